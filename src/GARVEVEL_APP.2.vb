@@ -6,13 +6,13 @@ Partial Public Class GARVEVEL_APP
 
     Private Const VendorID1 As Integer = &H1781
     Private Const ProductID1 As Integer = &H7ED
-    Private BufferOut() As Byte
-    Dim dt As DataTable 'Store the temp file as a Datatable
+    Private BufferOut(64) As Byte
+    Dim dt As New DataTable 'Store the temp file as a Datatable
     Dim sw As StreamWriter 'Creates File Writer (Streamwritter) for temp.log
     Private TempBuffer() As Byte
     Private i As Integer
     Private CH() As String
-    Private StringSeparators As String()
+    Private StringSeparators As String() = {";"}
     Private line As String
     Private DataReceived As Integer
     Private counter As Integer

@@ -21,7 +21,7 @@ Partial Public Class GARVEVEL_APP
     ''' the output box is not empty. dt must hold at least one row when it does, or Rows(Count - 1)
     ''' fails.
     ''' </summary>
-    Private Sub TextBox_Output_TextChanged(sender As Object, e As EventArgs)
+    Private Sub TextBox_Output_TextChanged(sender As Object, e As EventArgs) Handles TextBox_Output.TextChanged
         If RadioButton_Real_Time.Checked = True And (CheckBox_CHA.Checked = True Or CheckBox_CHB.Checked = True Or CheckBox_CHC.Checked = True Or CheckBox_CHT.Checked = True) And realtime = 1 And Not TextBox_Output.Text = "" And apply_button = 1 Then
             If Not TextBox_Ymin.Text = "" Then
                 ' The box text is converted to Double implicitly, so text that is not a number

@@ -1,6 +1,14 @@
 Partial Public Class GARVEVEL_APP
     Inherits System.Windows.Forms.Form
 
+    Dim CH2_y_min_abs, CH2_y_max_abs, CH3_y_min_abs, CH3_y_max_abs As Double
+    Dim CH4_y_min_abs, CH4_y_max_abs, CH5_y_min_abs, CH5_y_max_abs As Double
+    Dim x_min, x_max As Integer
+    Dim y1, y2, y3, y4, y5, y6, y7, y8, y9, y10 As Double
+    Dim f_end_time, fmax_value, fmax_time, ito, isp, mgr, mgr_start, mgr_end As Double
+    Dim steady_state, waiver, tburn As Double
+    Dim motor_level As String
+
     Public Sub PlotOffLine()
         ' All four areas are hidden first, and each checked block shows its own area again.
         ' Unchecked channels, and channels after an early exit, stay hidden.

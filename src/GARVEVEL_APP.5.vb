@@ -6,7 +6,9 @@ Imports System.IO.Ports
 Partial Public Class GARVEVEL_APP
     Inherits System.Windows.Forms.Form
 
-    Private Sub Button_Apply_Click(sender As System.Object, e As System.EventArgs)
+    Dim weight As Integer
+
+    Private Sub Button_Apply_Click(sender As System.Object, e As System.EventArgs) Handles Button_Apply.Click
         ' The button text doubles as state. "STOP" means a download, real-time or calibration run
         ' is active, and a click sends the stop code.
         If Button_Apply.Text = "STOP" Then
@@ -124,7 +126,7 @@ Partial Public Class GARVEVEL_APP
     End Sub
 
 
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         ' Every header line starts with an apostrophe, so Button_Open_Click skips it when the file
         ' is read back.
         SaveString = "'*****************************************************************************" & vbCrLf &
@@ -176,7 +178,7 @@ Partial Public Class GARVEVEL_APP
         ' (counter 0 and 1). The CH_Coef and Info rows are written above from the text boxes
         ' instead.
         For i = 0 To UBound(temp_string_array) - 1 'Selecting only data lines
-            If Left(temp_string_array(i), 1) <> "'" Then
+            If Strings.Left(temp_string_array(i), 1) <> "'" Then
                 If counter > 1 Then
                     SaveString = SaveString & temp_string_array(i) & vbCrLf                'saving data rows
                 End If
@@ -197,7 +199,7 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub Button_Clear_Input_output_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button_Clear_Input_output_Click(sender As System.Object, e As System.EventArgs) Handles Button_Clear_Input_output.Click
         Dim msh As MsgBoxResult
         msh = MsgBox("ATTENTION INPUT/OUTPUT DATA WILL BE LOST", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "RESET")
         If msh = MsgBoxResult.Yes Then
@@ -240,7 +242,7 @@ Partial Public Class GARVEVEL_APP
     End Sub
 
 
-    Private Sub Button_Open_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button_Open_Click(sender As System.Object, e As System.EventArgs) Handles Button_Open.Click
         If TextBox_Input.Text <> "" Or TextBox_Output.Text <> "" Then
             ' The box only offers OK, so it always returns Ok and the load is refused whenever
             ' either box holds text. Clear or reset first.
@@ -269,7 +271,7 @@ Partial Public Class GARVEVEL_APP
                 ' rows after a blank line are never read.
                 While line <> ""                                               'reading lines
                     Application.DoEvents()
-                    If Left(line, 1) <> "'" Then
+                    If Strings.Left(line, 1) <> "'" Then
                         ' Each row goes through TempBuffer and PortDataReceived, so the parsing
                         ' rules live in that routine, not here. Encoding.ASCII turns any non-ASCII
                         ' character into "?".
@@ -289,7 +291,7 @@ Partial Public Class GARVEVEL_APP
     End Sub
 
 
-    Private Sub Button_Image_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button_Image_Click(sender As System.Object, e As System.EventArgs) Handles Button_Image.Click
         Dim pngFileName As String
         Dim _bmp As New System.Drawing.Bitmap(Me.Width, Me.Height, Drawing.Imaging.PixelFormat.Format32bppArgb)
         Dim formImage As Drawing.Graphics = Drawing.Graphics.FromImage(_bmp)
@@ -303,7 +305,7 @@ Partial Public Class GARVEVEL_APP
         System.Diagnostics.Process.Start("explorer.exe", Directory.GetCurrentDirectory)
     End Sub
 
-    Private Sub Button_GLCD_THRUST_STAND_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button_GLCD_THRUST_STAND_Click(sender As System.Object, e As System.EventArgs) Handles Button_GLCD_THRUST_STAND.Click
         If Button_GLCD_THRUST_STAND.BackColor = Color.Green Then
             If TextBox_Input.Text <> "" Or TextBox_Output.Text <> "" Then
                 ' As in Button_Open_Click, the OK-only box always returns Ok, so a non-empty input
@@ -320,7 +322,7 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub Button_Reset_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button_Reset_Click(sender As System.Object, e As System.EventArgs) Handles Button_Reset.Click
         Dim msh As MsgBoxResult
         msh = MsgBox("ATTENTION ALL DATA WILL BE LOST", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "RESET")
         If msh = MsgBoxResult.Yes Then
@@ -399,7 +401,7 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub Button_Plot_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button_Plot_Click(sender As System.Object, e As System.EventArgs) Handles Button_Plot.Click
         If RadioButton_Real_Time.Checked = True Then
             ' The realtime flag is set before the plot routine runs.
             realtime = 1
@@ -503,7 +505,7 @@ Partial Public Class GARVEVEL_APP
     ''' does, or toggling by keyboard leaves the grids as they were. The same holds for the three
     ''' grid handlers below.
     ''' </summary>
-    Private Sub CheckBox_X_MagorGrid_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub CheckBox_X_MagorGrid_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles CheckBox_X_MagorGrid.MouseClick
         If CheckBox_X_MagorGrid.Checked = True Then
             Chart1.ChartAreas("CHA").AxisX.MajorGrid.Enabled = True
             Chart1.ChartAreas("CHB").AxisX.MajorGrid.Enabled = True
@@ -517,7 +519,7 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub CheckBox_X_MinorGrid_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub CheckBox_X_MinorGrid_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles CheckBox_X_MinorGrid.MouseClick
         If CheckBox_X_MinorGrid.Checked = True Then
             Chart1.ChartAreas("CHA").AxisX.MinorGrid.Enabled = True
             Chart1.ChartAreas("CHB").AxisX.MinorGrid.Enabled = True
@@ -531,7 +533,7 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub CheckBox_Y_MagorGrid_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub CheckBox_Y_MagorGrid_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles CheckBox_Y_MagorGrid.MouseClick
         If CheckBox_Y_MagorGrid.Checked = True Then
             Chart1.ChartAreas("CHA").AxisY.MajorGrid.Enabled = True
             Chart1.ChartAreas("CHB").AxisY.MajorGrid.Enabled = True
@@ -545,7 +547,7 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub CheckBox_Y_MinorGrid_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub CheckBox_Y_MinorGrid_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles CheckBox_Y_MinorGrid.MouseClick
         If CheckBox_Y_MinorGrid.Checked = True Then
             Chart1.ChartAreas("CHA").AxisY.MinorGrid.Enabled = True
             Chart1.ChartAreas("CHB").AxisY.MinorGrid.Enabled = True
@@ -558,7 +560,7 @@ Partial Public Class GARVEVEL_APP
             Chart1.ChartAreas("CHT").AxisY.MinorGrid.Enabled = False
         End If
     End Sub
-    Private Sub CheckBox_CHA_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_CHA_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_CHA.CheckedChanged
         If CheckBox_CHA.Checked = True Then
             ' Unchecking the others makes the channel boxes a single choice.
             CheckBox_CHB.Checked = False
@@ -581,7 +583,7 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub CheckBox_CHB_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_CHB_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_CHB.CheckedChanged
         If CheckBox_CHB.Checked = True Then
             CheckBox_CHA.Checked = False
             CheckBox_CHC.Checked = False
@@ -599,7 +601,7 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub CheckBox_CHC_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_CHC_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_CHC.CheckedChanged
         If CheckBox_CHC.Checked = True Then
             CheckBox_CHA.Checked = False
             CheckBox_CHB.Checked = False

@@ -5,11 +5,12 @@ Partial Public Class GARVEVEL_APP
 
 #Region "DECLARATIONS"
 
-    Private OpenFileDialog1 As OpenFileDialog
+    Private OpenFileDialog1 As New OpenFileDialog
 
     Dim input_string As String
     Dim output_string As String
-    Dim dt_T1 As DataTable
+    Dim dt_T1 As New DataTable
+    Dim dt_T2, dt_T3, dt_T4, dt_T5, dt_T6, dt_T7 As New DataTable
     Dim T1_y_min_abs As Double
     Dim T1_y_max_abs As Double
 
@@ -58,7 +59,7 @@ Partial Public Class GARVEVEL_APP
 
 #Region "REAL_TIME"
 
-    Private Sub CheckBox_CHT_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_CHT_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_CHT.CheckedChanged
 
         ' Only one channel box stays checked in real-time mode.
         If CheckBox_CHT.Checked = True Then
@@ -82,7 +83,7 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub CheckBox_waiver_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_waiver_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_waiver.CheckedChanged
         ' The waiver and incremental boxes exclude each other, but both may be unchecked.
         ' Unchecking the other box causes no further change, because each handler acts only on a
         ' check.
@@ -90,12 +91,12 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub CheckBox_incremental_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_incremental_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_incremental.CheckedChanged
         If CheckBox_incremental.Checked = True Then CheckBox_waiver.Checked = False
 
     End Sub
 
-    Private Sub RadioButton_Real_Time_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton_Real_Time_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton_Real_Time.CheckedChanged
         If RadioButton_Real_Time.Checked = False Then
             Try
                 ' The log writer is closed whenever real-time mode is left. Any failure to close
@@ -138,7 +139,7 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub RadioButton_DL_Data_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton_DL_Data_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton_DL_Data.CheckedChanged
         If RadioButton_DL_Data.Checked = True Then
             CheckBox_DL_MEM1.Visible = True
             CheckBox_DL_MEM2.Visible = True
@@ -154,7 +155,7 @@ Partial Public Class GARVEVEL_APP
 
 #Region "TAB_DL"
 
-    Private Sub CheckBox_CHA_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_CHA_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_CHA_T1.CheckedChanged
         ' Only one offline channel box stays checked.
         If CheckBox_CHA_T1.Checked = True Then
             CheckBox_CHB_T1.Checked = False
@@ -163,7 +164,7 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub CheckBox_CHB_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_CHB_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_CHB_T1.CheckedChanged
         If CheckBox_CHB_T1.Checked = True Then
             CheckBox_CHA_T1.Checked = False
             CheckBox_CHC_T1.Checked = False
@@ -172,7 +173,7 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub CheckBox_CHC_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_CHC_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_CHC_T1.CheckedChanged
         If CheckBox_CHC_T1.Checked = True Then
             CheckBox_CHA_T1.Checked = False
             CheckBox_CHB_T1.Checked = False
@@ -181,7 +182,7 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub CheckBox_CHT_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_CHT_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_CHT_T1.CheckedChanged
         If CheckBox_CHT_T1.Checked = True Then
             CheckBox_CHA_T1.Checked = False
             CheckBox_CHB_T1.Checked = False
@@ -189,11 +190,11 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub Button_PLOT_T1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_PLOT_T1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_PLOT_T1.Click
         PlotOffLine_T1()
     End Sub
 
-    Private Sub Button_IMG_T1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_IMG_T1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_IMG_T1.Click
 
         Dim bmp As New Bitmap(Me.Width, Me.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
         Dim gfx As Graphics = Graphics.FromImage(bmp)
@@ -207,7 +208,7 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub Button_OPEN_T1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_OPEN_T1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_OPEN_T1.Click
 
         ' Opening is refused while either text box holds text. An Exclamation box has only an OK
         ' button, so this always exits; Reset clears both boxes.
@@ -360,24 +361,24 @@ Partial Public Class GARVEVEL_APP
         Label_M_LEVEL_T1.Visible = False
     End Sub
 
-    Private Sub CheckBox_X_Mg_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_X_Mg_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_X_Mg_T1.CheckedChanged
         ' Each grid box maps one to one onto a grid flag of the single chart area.
         If CheckBox_X_Mg_T1.Checked = True Then Chart_T1.ChartAreas("ChartArea_T1").AxisX.MajorGrid.Enabled = True Else Chart_T1.ChartAreas("ChartArea_T1").AxisX.MajorGrid.Enabled = False
     End Sub
 
-    Private Sub CheckBox_Xmg_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_Xmg_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_Xmg_T1.CheckedChanged
         If CheckBox_Xmg_T1.Checked = True Then Chart_T1.ChartAreas("ChartArea_T1").AxisX.MinorGrid.Enabled = True Else Chart_T1.ChartAreas("ChartArea_T1").AxisX.MinorGrid.Enabled = False
     End Sub
 
-    Private Sub CheckBox_Y_Mg_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_Y_Mg_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_Y_Mg_T1.CheckedChanged
         If CheckBox_Y_Mg_T1.Checked = True Then Chart_T1.ChartAreas("ChartArea_T1").AxisY.MajorGrid.Enabled = True Else Chart_T1.ChartAreas("ChartArea_T1").AxisY.MajorGrid.Enabled = False
     End Sub
 
-    Private Sub CheckBox_Ymg_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_Ymg_T1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_Ymg_T1.CheckedChanged
         If CheckBox_Ymg_T1.Checked = True Then Chart_T1.ChartAreas("ChartArea_T1").AxisY.MinorGrid.Enabled = True Else Chart_T1.ChartAreas("ChartArea_T1").AxisY.MinorGrid.Enabled = False
     End Sub
 
-    Private Sub TextBox_Ymin_T1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox_Ymin_T1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_Ymin_T1.TextChanged
         If TextBox_Ymin_T1.Text <> "" Then
             Try
                 ' Text that cannot be parsed is ignored, so the axis keeps its last limit.
@@ -390,7 +391,7 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub TextBox_Ymax_T1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox_Ymax_T1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_Ymax_T1.TextChanged
         If TextBox_Ymax_T1.Text <> "" Then
             Try
                 Chart_T1.ChartAreas("ChartArea_T1").AxisY.Maximum = Double.Parse(TextBox_Ymax_T1.Text)
@@ -401,7 +402,7 @@ Partial Public Class GARVEVEL_APP
         End If
     End Sub
 
-    Private Sub Button_RESET_T1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_RESET_T1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_RESET_T1.Click
         HideLabels_T1()
         Chart_T1.ChartAreas("ChartArea_T1").Visible = False
         Chart_T1.Series("T1_CHA").Points.Clear()

@@ -4,7 +4,7 @@ Imports System.Windows.Forms.DataVisualization.Charting
 Partial Public Class GARVEVEL_APP
     Inherits System.Windows.Forms.Form
 
-    Dim saveFileDialog1 As SaveFileDialog
+    Dim saveFileDialog1 As New SaveFileDialog
 
     Dim SaveString As String
     Dim temp_string_array() As String
@@ -22,9 +22,9 @@ Partial Public Class GARVEVEL_APP
     Dim x, y As Double
 
 
-    Private dt_T8 As DataTable
-    Private dt_T1_SUMMARY, dt_T2_SUMMARY, dt_T3_SUMMARY, dt_T4_SUMMARY, dt_T5_SUMMARY As DataTable
-    Private dt_T6_SUMMARY, dt_T7_SUMMARY, dt_T8_SUMMARY As DataTable
+    Private dt_T8 As New DataTable
+    Private dt_T1_SUMMARY, dt_T2_SUMMARY, dt_T3_SUMMARY, dt_T4_SUMMARY, dt_T5_SUMMARY As New DataTable
+    Private dt_T6_SUMMARY, dt_T7_SUMMARY, dt_T8_SUMMARY As New DataTable
 
     Friend WithEvents TabPage12 As System.Windows.Forms.TabPage
     Friend WithEvents CheckBox_INCREMENTAL_T8 As System.Windows.Forms.CheckBox
@@ -59,12 +59,12 @@ Partial Public Class GARVEVEL_APP
     ''' Waiver and incremental exclude each other. Clearing the other box fires its handler, which
     ''' acts only on a check, so the two handlers never loop.
     ''' </summary>
-    Private Sub CheckBox_WAIVER_T8_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_WAIVER_T8_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_WAIVER_T8.CheckedChanged
         If CheckBox_WAIVER_T8.Checked = True Then
             CheckBox_INCREMENTAL_T8.Checked = False
         End If
     End Sub
-    Private Sub CheckBox_INCREMENTAL_T8_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_INCREMENTAL_T8_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_INCREMENTAL_T8.CheckedChanged
         If CheckBox_INCREMENTAL_T8.Checked = True Then
             CheckBox_WAIVER_T8.Checked = False
         End If
@@ -157,7 +157,7 @@ Partial Public Class GARVEVEL_APP
     ''' stored; unchecking clears the series. The table must be loaded first, and an empty table
     ''' plots nothing. T2 to T8 follow the same pattern.
     ''' </summary>
-    Private Sub CheckBox_T1_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_T1_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_T1_SUMMARY.CheckedChanged
         If CheckBox_T1_SUMMARY.Checked = True Then
             For i = 0 To dt_T1_SUMMARY.Rows.Count - 1
                 Chart_SUMMARY.Series("T1_SUMMARY").Points.AddXY(Math.Round(Double.Parse(CStr(dt_T1_SUMMARY.Rows(i).Item(0))), 3), Double.Parse(CStr(dt_T1_SUMMARY.Rows(i).Item(1))))
@@ -167,7 +167,7 @@ Partial Public Class GARVEVEL_APP
             Chart_SUMMARY.Series("T1_SUMMARY").Points.Clear()
         End If
     End Sub
-    Private Sub CheckBox_T2_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_T2_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_T2_SUMMARY.CheckedChanged
         If CheckBox_T2_SUMMARY.Checked = True Then
             For i = 0 To dt_T2_SUMMARY.Rows.Count - 1
                 Chart_SUMMARY.Series("T2_SUMMARY").Points.AddXY(Math.Round(Double.Parse(CStr(dt_T2_SUMMARY.Rows(i).Item(0))), 3), Double.Parse(CStr(dt_T2_SUMMARY.Rows(i).Item(1))))
@@ -177,7 +177,7 @@ Partial Public Class GARVEVEL_APP
             Chart_SUMMARY.Series("T2_SUMMARY").Points.Clear()
         End If
     End Sub
-    Private Sub CheckBox_T3_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_T3_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_T3_SUMMARY.CheckedChanged
         If CheckBox_T3_SUMMARY.Checked = True Then
             For i = 0 To dt_T3_SUMMARY.Rows.Count - 1
                 Chart_SUMMARY.Series("T3_SUMMARY").Points.AddXY(Math.Round(Double.Parse(CStr(dt_T3_SUMMARY.Rows(i).Item(0))), 3), Double.Parse(CStr(dt_T3_SUMMARY.Rows(i).Item(1))))
@@ -187,7 +187,7 @@ Partial Public Class GARVEVEL_APP
             Chart_SUMMARY.Series("T3_SUMMARY").Points.Clear()
         End If
     End Sub
-    Private Sub CheckBox_T4_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_T4_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_T4_SUMMARY.CheckedChanged
         If CheckBox_T4_SUMMARY.Checked = True Then
             For i = 0 To dt_T4_SUMMARY.Rows.Count - 1
                 Chart_SUMMARY.Series("T4_SUMMARY").Points.AddXY(Math.Round(Double.Parse(CStr(dt_T4_SUMMARY.Rows(i).Item(0))), 3), Double.Parse(CStr(dt_T4_SUMMARY.Rows(i).Item(1))))
@@ -197,7 +197,7 @@ Partial Public Class GARVEVEL_APP
             Chart_SUMMARY.Series("T4_SUMMARY").Points.Clear()
         End If
     End Sub
-    Private Sub CheckBox_T5_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_T5_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_T5_SUMMARY.CheckedChanged
         If CheckBox_T5_SUMMARY.Checked = True Then
             For i = 0 To dt_T5_SUMMARY.Rows.Count - 1
                 Chart_SUMMARY.Series("T5_SUMMARY").Points.AddXY(Math.Round(Double.Parse(CStr(dt_T5_SUMMARY.Rows(i).Item(0))), 3), Double.Parse(CStr(dt_T5_SUMMARY.Rows(i).Item(1))))
@@ -207,7 +207,7 @@ Partial Public Class GARVEVEL_APP
             Chart_SUMMARY.Series("T5_SUMMARY").Points.Clear()
         End If
     End Sub
-    Private Sub CheckBox_T6_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_T6_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_T6_SUMMARY.CheckedChanged
         If CheckBox_T6_SUMMARY.Checked = True Then
             For i = 0 To dt_T6_SUMMARY.Rows.Count - 1
                 Chart_SUMMARY.Series("T6_SUMMARY").Points.AddXY(Math.Round(Double.Parse(CStr(dt_T6_SUMMARY.Rows(i).Item(0))), 3), Double.Parse(CStr(dt_T6_SUMMARY.Rows(i).Item(1))))
@@ -217,7 +217,7 @@ Partial Public Class GARVEVEL_APP
             Chart_SUMMARY.Series("T6_SUMMARY").Points.Clear()
         End If
     End Sub
-    Private Sub CheckBox_T7_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_T7_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_T7_SUMMARY.CheckedChanged
         If CheckBox_T7_SUMMARY.Checked = True Then
             For i = 0 To dt_T7_SUMMARY.Rows.Count - 1
                 Chart_SUMMARY.Series("T7_SUMMARY").Points.AddXY(Math.Round(Double.Parse(CStr(dt_T7_SUMMARY.Rows(i).Item(0))), 3), Double.Parse(CStr(dt_T7_SUMMARY.Rows(i).Item(1))))
@@ -230,7 +230,7 @@ Partial Public Class GARVEVEL_APP
 #End Region
 
 #Region "T8_SUMMARY Checkbox"
-    Private Sub CheckBox_T8_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox_T8_SUMMARY_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_T8_SUMMARY.CheckedChanged
         If CheckBox_T8_SUMMARY.Checked = True Then
             For i = 0 To dt_T8_SUMMARY.Rows.Count - 1
                 Chart_SUMMARY.Series("T8_SUMMARY").Points.AddXY(Math.Round(Double.Parse(CStr(dt_T8_SUMMARY.Rows(i).Item(0))), 3), Double.Parse(CStr(dt_T8_SUMMARY.Rows(i).Item(1))))
@@ -243,7 +243,7 @@ Partial Public Class GARVEVEL_APP
 #End Region
 
 #Region "IMG Button"
-    Private Sub Button_IMG_SUMMARY_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button_IMG_SUMMARY_Click(sender As System.Object, e As System.EventArgs) Handles Button_IMG_SUMMARY.Click
         ' Captures the screen area under the form, so any window covering it is captured too.
         Dim bmp As New Bitmap(Me.Width, Me.Height,
                        System.Drawing.Imaging.PixelFormat.Format32bppArgb)
@@ -275,11 +275,11 @@ Partial Public Class GARVEVEL_APP
         TextBox_ENG_NOTES.Text = "" 'TextBox_ENG_NOTES - Notes to be included in the ENG file
     End Sub
 
-    Private Sub Button_Reset_ENG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_Reset_ENG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Reset_ENG.Click
         ResetEng()
     End Sub
 
-    Private Sub Button_Create_ENG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_Create_ENG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Create_ENG.Click
 
         ' CreateDirectory does nothing if the folder already exists.
         Directory.CreateDirectory(Directory.GetCurrentDirectory() & "\ENGINES")

@@ -31,8 +31,14 @@ Partial Public Class GARVEVEL_APP
     Friend WithEvents OvalShape4 As Microsoft.VisualBasic.PowerPacks.OvalShape
     Friend WithEvents RichTextBox1 As System.Windows.Forms.RichTextBox
     Private WithEvents SerialPort1 As System.IO.Ports.SerialPort
+    ' A report is the report-ID byte and 64 data bytes.
+    Private BufferIn(64) As Byte
+    Private pHandle1 As Integer
+    Private HID_Connected As Integer
+    Private objMutex As Mutex
+    Private help_txt As String
 
-    Private Sub Form1_Load(sender As System.Object, e As System.EventArgs)
+    Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
         ' A named mutex allows one running copy. WaitOne(0) returns at once, and False means
         ' another process holds the mutex, so this copy releases its handle and ends.
@@ -317,7 +323,7 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub Form1_FormClosed(sender As System.Object, e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub Form1_FormClosed(sender As System.Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
 
 
 #Region "HID DEACTIVATION"
