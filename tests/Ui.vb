@@ -48,6 +48,32 @@ Public Module Ui
         Return form
     End Function
 
+    ''' <summary>Waits, with the form's message loop running, until the condition holds.</summary>
+    Public Sub WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 10)
+        Dim deadline = DateTime.Now.AddSeconds(seconds)
+        Dim met As Boolean
+        Do
+            Threading.Thread.Sleep(50)
+            Run(Sub() met = condition())
+        Loop Until met Or DateTime.Now > deadline
+        Assert.True(met, "timed out")
+    End Sub
+
+    ''' <summary>
+    ''' A file in the saved format with a burn on channel A: flat at 500, a rise to 3000 at 0.8 s, a
+    ''' fall to 480 (the propellant burnt) from 1.6 s; B counts up, C is 25000, T 1000 plus 10 a row.
+    ''' </summary>
+    Public Function BurnTest(Optional header As String = "CH_Coef;1;1;0.001;1000;" & vbCrLf & "Info;MOTOR1;7;;1;") As String
+        Dim a = {500, 500, 500, 500, 520, 900, 1800, 2600, 3000, 2900, 2700, 2400, 2000, 1500, 1000, 600, 480, 480, 480, 480, 480, 480}
+        Dim text = "'saved test" & vbCrLf & header & vbCrLf
+        For i = 0 To a.Length - 1
+            text &= String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.00};{1};{2};25000;{3};", i * 0.1, a(i), 200 + i, 1000 + i * 10) & vbCrLf
+        Next
+        Dim name = Path.Combine(Path.GetTempPath(), "ralnolin_" & Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllText(name, text)
+        Return name
+    End Function
+
     Public Sub Close(form As GARVEVEL_APP)
         Run(Sub() form.Close())
     End Sub
