@@ -299,7 +299,8 @@ Partial Public Class GARVEVEL_APP
         ' lying over it.
         formImage.CopyFromScreen(Me.Location.X, Me.Location.Y, 0, 0, Me.Size, Drawing.CopyPixelOperation.SourceCopy)
         ' The parts are not zero-padded, so 9:05:03 gives "_9_5_3" and names do not sort by time.
-        pngFileName = Directory.GetCurrentDirectory & "\GLCD_THRUST_STAND_" & Date.Now.Year & "_" & Date.Now.Month & "_" & Date.Now.Day & "_" & Date.Now.Hour & "_" & Date.Now.Minute & "_" & Date.Now.Second & ".png"
+        ' libgdiplus writes the file under Mono, so the folder is joined with the platform's separator.
+        pngFileName = Directory.GetCurrentDirectory & Path.DirectorySeparatorChar & "GLCD_THRUST_STAND_" & Date.Now.Year & "_" & Date.Now.Month & "_" & Date.Now.Day & "_" & Date.Now.Hour & "_" & Date.Now.Minute & "_" & Date.Now.Second & ".png"
         _bmp.Save(pngFileName, Drawing.Imaging.ImageFormat.Png)
         ' Opens Explorer on the working folder, where the image was saved.
         System.Diagnostics.Process.Start("explorer.exe", Directory.GetCurrentDirectory)

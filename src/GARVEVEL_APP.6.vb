@@ -203,7 +203,7 @@ Partial Public Class GARVEVEL_APP
         gfx.CopyFromScreen(Location.X, Location.Y, 0, 0, Size, CopyPixelOperation.SourceCopy)
         ' The date and time parts are not zero-padded, so names do not sort in time order. Two
         ' captures within one second share a name.
-        bmp.Save(Directory.GetCurrentDirectory & "\GLCD_THRUST_STAND_T1_" & DateTime.Now.Year & "_" & DateTime.Now.Month & "_" & DateTime.Now.Day & "_" & DateTime.Now.Hour & "_" & DateTime.Now.Minute & "_" & DateTime.Now.Second & ".png", System.Drawing.Imaging.ImageFormat.Png)
+        bmp.Save(Directory.GetCurrentDirectory & Path.DirectorySeparatorChar & "GLCD_THRUST_STAND_T1_" & DateTime.Now.Year & "_" & DateTime.Now.Month & "_" & DateTime.Now.Day & "_" & DateTime.Now.Hour & "_" & DateTime.Now.Minute & "_" & DateTime.Now.Second & ".png", System.Drawing.Imaging.ImageFormat.Png)
         Process.Start("explorer.exe", Directory.GetCurrentDirectory)
 
     End Sub

@@ -251,7 +251,7 @@ Partial Public Class GARVEVEL_APP
         g.CopyFromScreen(Me.Location.X, Me.Location.Y, 0, 0, Me.Size, CopyPixelOperation.SourceCopy)
         ' Date parts are not zero-padded, so the names do not sort by time as text. Two captures
         ' in the same second get the same name.
-        bmp.Save(Directory.GetCurrentDirectory() & "\GLCD_THRUST_STAND_SUMMARY_" & Date.Now.Year & "_" & Date.Now.Month & "_" & Date.Now.Day & "_" & Date.Now.Hour & "_" & Date.Now.Minute & "_" & Date.Now.Second & ".png", System.Drawing.Imaging.ImageFormat.Png)
+        bmp.Save(Directory.GetCurrentDirectory() & Path.DirectorySeparatorChar & "GLCD_THRUST_STAND_SUMMARY_" & Date.Now.Year & "_" & Date.Now.Month & "_" & Date.Now.Day & "_" & Date.Now.Hour & "_" & Date.Now.Minute & "_" & Date.Now.Second & ".png", System.Drawing.Imaging.ImageFormat.Png)
         System.Diagnostics.Process.Start("explorer.exe", Directory.GetCurrentDirectory())
     End Sub
 #End Region

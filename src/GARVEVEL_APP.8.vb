@@ -272,7 +272,7 @@ Partial Public Class GARVEVEL_APP
         Dim bmp As New Bitmap(Me.Width, Me.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
         Dim gfx As Graphics = Graphics.FromImage(bmp)
         gfx.CopyFromScreen(Location.X, Location.Y, 0, 0, Size, CopyPixelOperation.SourceCopy)
-        bmp.Save(Directory.GetCurrentDirectory & "\GLCD_THRUST_STAND_T" & PageOf(sender) & "_" & DateTime.Now.Year & "_" & DateTime.Now.Month & "_" & DateTime.Now.Day & "_" & DateTime.Now.Hour & "_" & DateTime.Now.Minute & "_" & DateTime.Now.Second & ".png", System.Drawing.Imaging.ImageFormat.Png)
+        bmp.Save(Directory.GetCurrentDirectory & Path.DirectorySeparatorChar & "GLCD_THRUST_STAND_T" & PageOf(sender) & "_" & DateTime.Now.Year & "_" & DateTime.Now.Month & "_" & DateTime.Now.Day & "_" & DateTime.Now.Hour & "_" & DateTime.Now.Minute & "_" & DateTime.Now.Second & ".png", System.Drawing.Imaging.ImageFormat.Png)
         Process.Start("explorer.exe", Directory.GetCurrentDirectory)
     End Sub
 

@@ -96,8 +96,7 @@ Public Class StandTests
         Dim form = StartForm(BurnTest())
         Try
             Run(Sub() form.RadioButton_FORMAT.Checked = True)
-            Answer(DialogResult.Yes)
-            Run(Sub() form.Button_Apply.PerformClick())
+            Answering(DialogResult.Yes, Sub() form.Button_Apply.PerformClick())
             Run(Sub()
                     Dim box = Global.RALNOLIN.My.MyProject.Forms.Form_MSG
                     Assert.Equal("0", box.Label2.Text)

@@ -69,32 +69,56 @@ Public Module Ui
         For i = 0 To a.Length - 1
             text &= String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.00};{1};{2};25000;{3};", i * 0.1, a(i), 200 + i, 1000 + i * 10) & vbCrLf
         Next
-        Dim name = Path.Combine(Path.GetTempPath(), "ralnolin_" & Guid.NewGuid().ToString("N") & ".txt")
-        File.WriteAllText(name, text)
-        Return name
+        Return TestFile(text)
     End Function
 
     Public Sub Close(form As GARVEVEL_APP)
         Run(Sub() form.Close())
     End Sub
 
+    ''' <summary>The title of the last message box or dialog that Answering answered.</summary>
+    Public LastAnswered As String
+
     ''' <summary>
-    ''' Answers the next message box or dialog with the given result, as a person would.
+    ''' Runs the action on the form's thread and answers the first message box or dialog it shows
+    ''' with the given result, as a person would: a file dialog gets the file name typed and its
+    ''' Open or Save button.
     ''' </summary>
-    Public Sub Answer(result As DialogResult)
+    Public Sub Answering(result As DialogResult, action As Action, Optional fileName As String = Nothing)
+        LastAnswered = Nothing
         Run(Sub()
                 Dim timer As New Windows.Forms.Timer With {.Interval = 50}
                 AddHandler timer.Tick, Sub()
                                            For Each open As Form In Application.OpenForms
                                                If open.Modal Then
                                                    timer.Stop()
-                                                   open.DialogResult = result
+                                                   LastAnswered = open.Text
+                                                   If fileName Is Nothing Then
+                                                       open.DialogResult = result
+                                                   Else
+                                                       For Each box In open.Controls.OfType(Of ComboBox).Where(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                                           box.Text = fileName
+                                                       Next
+                                                       open.Controls.OfType(Of Button).First(Function(c) c.Text = "Open" Or c.Text = "Save").PerformClick()
+                                                   End If
                                                    Exit For
                                                End If
                                            Next
                                        End Sub
                 timer.Start()
+                Try
+                    action()
+                Finally
+                    timer.Dispose()
+                End Try
             End Sub)
     End Sub
+
+    ''' <summary>A file of the given text in the temporary folder.</summary>
+    Public Function TestFile(text As String) As String
+        Dim name = Path.Combine(Path.GetTempPath(), "ralnolin_" & Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllText(name, text)
+        Return name
+    End Function
 
 End Module
