@@ -12,17 +12,23 @@ Public Module Ui
 
     Private Function StartHost() As Control
         Dim created As Control = Nothing
+        Dim failure As Exception = Nothing
         Dim ready As New ManualResetEvent(False)
         Dim loopThread As New Thread(Sub()
-                                         created = New Control()
-                                         Dim handle = created.Handle
+                                         Try
+                                             created = New Control()
+                                             Dim handle = created.Handle
+                                         Catch ex As Exception
+                                             failure = ex
+                                         End Try
                                          ready.Set()
-                                         Application.Run()
+                                         If failure Is Nothing Then Application.Run()
                                      End Sub)
         loopThread.IsBackground = True
         loopThread.SetApartmentState(ApartmentState.STA)
         loopThread.Start()
         ready.WaitOne()
+        If failure IsNot Nothing Then Throw New InvalidOperationException("The forms' thread could not start", failure)
         Return created
     End Function
 
