@@ -10,6 +10,8 @@ Partial Public Class GARVEVEL_APP
     ' The Y range of each page's last plot, which an empty Ymin/Ymax box falls back to.
     Dim Tn_y_min_abs(8), Tn_y_max_abs(8) As Double
 
+    ReadOnly test_channels As String() = {"CHA", "CHB", "CHC", "CHT"}
+
     ' Motor classes by total impulse: each upper bound, 0.3125 N·s doubled k times, is included.
     ReadOnly motor_classes As String() = {"1/8A", "1/4A", "1/2A", "A", "B", "C", "D", "E", "F", "G", "H", "I", "J", "K", "L", "M", "N", "O"}
     ReadOnly motor_levels As String() = {"Micro", "Low Power", "Low Power", "Low Power", "Low Power", "Low Power", "Low Power", "Mid Power", "Mid Power", "Mid Power",
@@ -87,8 +89,8 @@ Partial Public Class GARVEVEL_APP
     Sub PlotOffLine_Tn(n As Integer)
         Dim table = TestTable(n)
         Dim column As Integer = 0
-        For Each channel In {"CHA", "CHB", "CHC", "CHT"}
-            If PageControl("CheckBox_" & channel, n).Checked Then column = Array.IndexOf({"CHA", "CHB", "CHC", "CHT"}, channel) + 2
+        For k = 0 To 3
+            If PageControl("CheckBox_" & test_channels(k), n).Checked Then column = k + 2
         Next
         If column = 0 Then Exit Sub
         Dim incremental As Boolean = PageControl("CheckBox_INCREMENTAL", n).Checked
@@ -217,7 +219,7 @@ Partial Public Class GARVEVEL_APP
 
         Dim chart As DataVisualization.Charting.Chart = PageControl("Chart", n)
         Dim area = chart.ChartAreas("ChartArea_T" & n)
-        For Each channel In {"CHA", "CHB", "CHC", "CHT"}
+        For Each channel In test_channels
             chart.Series("T" & n & "_" & channel).Points.Clear()
         Next
         area.AxisY.Minimum = Math.Round(Tn_y_min_abs(n), 2)
@@ -227,7 +229,7 @@ Partial Public Class GARVEVEL_APP
 
         ' The trace: fifteen samples either side of the burn, padded at 0 past the table's ends with
         ' the start's sample step; the burn itself also goes to the summary table.
-        Dim points = chart.Series("T" & n & "_" & {"CHA", "CHB", "CHC", "CHT"}(column - 2)).Points
+        Dim points = chart.Series("T" & n & "_" & test_channels(column - 2)).Points
         Dim sample_step = Double.Parse(table.Rows(f_start_position + 1).Item(1)) - Double.Parse(table.Rows(f_start_position).Item(1))
         Dim summary = SummaryTable(n)
         summary.Clear()
@@ -258,7 +260,7 @@ Partial Public Class GARVEVEL_APP
     ' its page what the T1 handler of the same name does.
     Private Sub CheckBox_CH_Tn_CheckedChanged(sender As Object, e As EventArgs)
         If sender.Checked Then
-            For Each channel In {"CHA", "CHB", "CHC", "CHT"}
+            For Each channel In test_channels
                 If PageControl("CheckBox_" & channel, PageOf(sender)) IsNot sender Then PageControl("CheckBox_" & channel, PageOf(sender)).Checked = False
             Next
         End If
@@ -381,7 +383,7 @@ Partial Public Class GARVEVEL_APP
         Dim n = PageOf(sender)
         HideLabels_Tn(n)
         PageControl("Chart", n).ChartAreas("ChartArea_T" & n).Visible = False
-        For Each channel In {"CHA", "CHB", "CHC", "CHT"}
+        For Each channel In test_channels
             PageControl("Chart", n).Series("T" & n & "_" & channel).Points.Clear()
             PageControl("CheckBox_" & channel, n).Checked = False
         Next
@@ -410,7 +412,7 @@ Partial Public Class GARVEVEL_APP
         TextBox_ENG_CODE.Text = motor_class & Math.Round(favg, 0).ToString
         temp_string = ""
         For column As Integer = 2 To 3
-            If PageControl("CheckBox_" & {"CHA", "CHB"}(column - 2), n).Checked Then
+            If PageControl("CheckBox_" & test_channels(column - 2), n).Checked Then
                 For row_index As Integer = (f_start_position + 1) To f_end_position
                     x = Math.Round(Double.Parse(CStr(table.Rows(row_index).Item(1))) - f_start_time, 3)
                     y = Math.Round(Double.Parse(CStr(table.Rows(row_index).Item(column))) - f_start_value, 3)
