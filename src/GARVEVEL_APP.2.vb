@@ -69,12 +69,12 @@ Partial Public Class GARVEVEL_APP
                     End Try
                 End If
 
-                ' The box text is converted implicitly and no Try surrounds it, so non-numeric
-                ' text raises an exception here on every line.
-                coefa = TextBox_CoefA.Text
-                coefb = TextBox_CoefB.Text
-                coefc = TextBox_CoefC.Text
-                coeft = TextBox_CoefT.Text
+                ' A box that holds no number, such as one the user is still typing in, keeps the
+                ' last coefficient.
+                If IsNumeric(TextBox_CoefA.Text) Then coefa = TextBox_CoefA.Text
+                If IsNumeric(TextBox_CoefB.Text) Then coefb = TextBox_CoefB.Text
+                If IsNumeric(TextBox_CoefC.Text) Then coefc = TextBox_CoefC.Text
+                If IsNumeric(TextBox_CoefT.Text) Then coeft = TextBox_CoefT.Text
 
                 'Converts the channel values to forces and preserves two decimal points
                 temp = Double.Parse(CH(2)) * coefa * 0.00980665

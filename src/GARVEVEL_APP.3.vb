@@ -23,50 +23,50 @@ Partial Public Class GARVEVEL_APP
     ''' </summary>
     Private Sub TextBox_Output_TextChanged(sender As Object, e As EventArgs) Handles TextBox_Output.TextChanged
         If RadioButton_Real_Time.Checked = True And (CheckBox_CHA.Checked = True Or CheckBox_CHB.Checked = True Or CheckBox_CHC.Checked = True Or CheckBox_CHT.Checked = True) And realtime = 1 And Not TextBox_Output.Text = "" And apply_button = 1 Then
-            If Not TextBox_Ymin.Text = "" Then
-                ' The box text is converted to Double implicitly, so text that is not a number
-                ' raises an error here. The same two boxes set the limits for all four channels.
+            If IsNumeric(TextBox_Ymin.Text) Then
+                ' A box that holds no number, such as a limit still being typed, counts as empty.
+                ' The same two boxes set the limits for all four channels.
                 CH2_live_y_min = TextBox_Ymin.Text
             Else
                 ' The running minimum is lowered when the new reading is below it. The axis
                 ' minimum is then taken from it less 0.5% of its size. Example: a running minimum
-                ' of 200 gives an axis minimum of 199.
+                ' of 200 gives an axis minimum of 199, and one of -200 gives -201.
                 If dt.Rows(dt.Rows.Count - 1)(2) < CH2_live_y_min_abs Then
                     CH2_live_y_min_abs = dt.Rows(dt.Rows.Count - 1)(2)
                     CH2_live_y_min = CH2_live_y_min_abs
                     If CH2_live_y_min > 0 Then
                         CH2_live_y_min = CH2_live_y_min - System.Math.Abs(CH2_live_y_min * 0.005)
                     Else
-                        CH2_live_y_min = CH2_live_y_min + System.Math.Abs(CH2_live_y_min * 0.005)
+                        CH2_live_y_min = CH2_live_y_min - System.Math.Abs(CH2_live_y_min * 0.005)
                     End If
                 Else
                     CH2_live_y_min = CH2_live_y_min_abs
                     If CH2_live_y_min > 0 Then
                         CH2_live_y_min = CH2_live_y_min - System.Math.Abs(CH2_live_y_min * 0.005)
                     Else
-                        CH2_live_y_min = CH2_live_y_min + System.Math.Abs(CH2_live_y_min * 0.005)
+                        CH2_live_y_min = CH2_live_y_min - System.Math.Abs(CH2_live_y_min * 0.005)
                     End If
                 End If
             End If
-            If Not TextBox_Ymax.Text = "" Then
+            If IsNumeric(TextBox_Ymax.Text) Then
                 CH2_live_y_max = TextBox_Ymax.Text
             Else
                 ' Mirror of the minimum. Example: a running maximum of 400 gives an axis maximum
-                ' of 402.
+                ' of 402, and one of -400 gives -398.
                 If dt.Rows(dt.Rows.Count - 1)(2) > CH2_live_y_max_abs Then
                     CH2_live_y_max_abs = dt.Rows(dt.Rows.Count - 1)(2)
                     CH2_live_y_max = CH2_live_y_max_abs
                     If CH2_live_y_max > 0 Then
                         CH2_live_y_max = CH2_live_y_max + System.Math.Abs(CH2_live_y_max * 0.005)
                     Else
-                        CH2_live_y_max = CH2_live_y_max - System.Math.Abs(CH2_live_y_max * 0.005)
+                        CH2_live_y_max = CH2_live_y_max + System.Math.Abs(CH2_live_y_max * 0.005)
                     End If
                 Else
                     CH2_live_y_max = CH2_live_y_max_abs
                     If CH2_live_y_max > 0 Then
                         CH2_live_y_max = CH2_live_y_max + System.Math.Abs(CH2_live_y_max * 0.005)
                     Else
-                        CH2_live_y_max = CH2_live_y_max - System.Math.Abs(CH2_live_y_max * 0.005)
+                        CH2_live_y_max = CH2_live_y_max + System.Math.Abs(CH2_live_y_max * 0.005)
                     End If
                 End If
             End If
@@ -139,7 +139,7 @@ Partial Public Class GARVEVEL_APP
             ' The chart expands these keywords per point to the X axis label and the Y value.
             Chart1.Series("CHA").ToolTip = "#AXISLABEL : #VALY"
 
-            If Not TextBox_Ymin.Text = "" Then
+            If IsNumeric(TextBox_Ymin.Text) Then
                 CH3_live_y_min = TextBox_Ymin.Text
             Else
                 If dt.Rows(dt.Rows.Count - 1)(3) < CH3_live_y_min_abs Then
@@ -148,18 +148,18 @@ Partial Public Class GARVEVEL_APP
                     If CH3_live_y_min > 0 Then
                         CH3_live_y_min = CH3_live_y_min - System.Math.Abs(CH3_live_y_min * 0.005)
                     Else
-                        CH3_live_y_min = CH3_live_y_min + System.Math.Abs(CH3_live_y_min * 0.005)
+                        CH3_live_y_min = CH3_live_y_min - System.Math.Abs(CH3_live_y_min * 0.005)
                     End If
                 Else
                     CH3_live_y_min = CH3_live_y_min_abs
                     If CH3_live_y_min > 0 Then
                         CH3_live_y_min = CH3_live_y_min - System.Math.Abs(CH3_live_y_min * 0.005)
                     Else
-                        CH3_live_y_min = CH3_live_y_min + System.Math.Abs(CH3_live_y_min * 0.005)
+                        CH3_live_y_min = CH3_live_y_min - System.Math.Abs(CH3_live_y_min * 0.005)
                     End If
                 End If
             End If
-            If Not TextBox_Ymax.Text = "" Then
+            If IsNumeric(TextBox_Ymax.Text) Then
                 CH3_live_y_max = TextBox_Ymax.Text
             Else
                 If dt.Rows(dt.Rows.Count - 1)(3) > CH3_live_y_max_abs Then
@@ -168,14 +168,14 @@ Partial Public Class GARVEVEL_APP
                     If CH3_live_y_max > 0 Then
                         CH3_live_y_max = CH3_live_y_max + System.Math.Abs(CH3_live_y_max * 0.005)
                     Else
-                        CH3_live_y_max = CH3_live_y_max - System.Math.Abs(CH3_live_y_max * 0.005)
+                        CH3_live_y_max = CH3_live_y_max + System.Math.Abs(CH3_live_y_max * 0.005)
                     End If
                 Else
                     CH3_live_y_max = CH3_live_y_max_abs
                     If CH3_live_y_max > 0 Then
                         CH3_live_y_max = CH3_live_y_max + System.Math.Abs(CH3_live_y_max * 0.005)
                     Else
-                        CH3_live_y_max = CH3_live_y_max - System.Math.Abs(CH3_live_y_max * 0.005)
+                        CH3_live_y_max = CH3_live_y_max + System.Math.Abs(CH3_live_y_max * 0.005)
                     End If
                 End If
             End If
@@ -238,7 +238,7 @@ Partial Public Class GARVEVEL_APP
 
             Chart1.Series("CHB").ToolTip = "#AXISLABEL : #VALY"
 
-            If Not TextBox_Ymin.Text = "" Then
+            If IsNumeric(TextBox_Ymin.Text) Then
                 CH4_live_y_min = TextBox_Ymin.Text
             Else
                 If dt.Rows(dt.Rows.Count - 1)(4) < CH4_live_y_min_abs Then
@@ -247,18 +247,18 @@ Partial Public Class GARVEVEL_APP
                     If CH4_live_y_min > 0 Then
                         CH4_live_y_min = CH4_live_y_min - System.Math.Abs(CH4_live_y_min * 0.005)
                     Else
-                        CH4_live_y_min = CH4_live_y_min + System.Math.Abs(CH4_live_y_min * 0.005)
+                        CH4_live_y_min = CH4_live_y_min - System.Math.Abs(CH4_live_y_min * 0.005)
                     End If
                 Else
                     CH4_live_y_min = CH4_live_y_min_abs
                     If CH4_live_y_min > 0 Then
                         CH4_live_y_min = CH4_live_y_min - System.Math.Abs(CH4_live_y_min * 0.005)
                     Else
-                        CH4_live_y_min = CH4_live_y_min + System.Math.Abs(CH4_live_y_min * 0.005)
+                        CH4_live_y_min = CH4_live_y_min - System.Math.Abs(CH4_live_y_min * 0.005)
                     End If
                 End If
             End If
-            If Not TextBox_Ymax.Text = "" Then
+            If IsNumeric(TextBox_Ymax.Text) Then
                 CH4_live_y_max = TextBox_Ymax.Text
             Else
                 If dt.Rows(dt.Rows.Count - 1)(4) > CH4_live_y_max_abs Then
@@ -267,14 +267,14 @@ Partial Public Class GARVEVEL_APP
                     If CH4_live_y_max > 0 Then
                         CH4_live_y_max = CH4_live_y_max + System.Math.Abs(CH4_live_y_max * 0.005)
                     Else
-                        CH4_live_y_max = CH4_live_y_max - System.Math.Abs(CH4_live_y_max * 0.005)
+                        CH4_live_y_max = CH4_live_y_max + System.Math.Abs(CH4_live_y_max * 0.005)
                     End If
                 Else
                     CH4_live_y_max = CH4_live_y_max_abs
                     If CH4_live_y_max > 0 Then
                         CH4_live_y_max = CH4_live_y_max + System.Math.Abs(CH4_live_y_max * 0.005)
                     Else
-                        CH4_live_y_max = CH4_live_y_max - System.Math.Abs(CH4_live_y_max * 0.005)
+                        CH4_live_y_max = CH4_live_y_max + System.Math.Abs(CH4_live_y_max * 0.005)
                     End If
                 End If
             End If
@@ -335,7 +335,7 @@ Partial Public Class GARVEVEL_APP
 
             Chart1.Series("CHC").ToolTip = "#AXISLABEL : #VALY"
 
-            If Not TextBox_Ymin.Text = "" Then
+            If IsNumeric(TextBox_Ymin.Text) Then
                 CH5_live_y_min = TextBox_Ymin.Text
             Else
                 If dt.Rows(dt.Rows.Count - 1)(5) < CH5_live_y_min_abs Then
@@ -344,18 +344,18 @@ Partial Public Class GARVEVEL_APP
                     If CH5_live_y_min > 0 Then
                         CH5_live_y_min = CH5_live_y_min - System.Math.Abs(CH5_live_y_min * 0.005)
                     Else
-                        CH5_live_y_min = CH5_live_y_min + System.Math.Abs(CH5_live_y_min * 0.005)
+                        CH5_live_y_min = CH5_live_y_min - System.Math.Abs(CH5_live_y_min * 0.005)
                     End If
                 Else
                     CH5_live_y_min = CH5_live_y_min_abs
                     If CH5_live_y_min > 0 Then
                         CH5_live_y_min = CH5_live_y_min - System.Math.Abs(CH5_live_y_min * 0.005)
                     Else
-                        CH5_live_y_min = CH5_live_y_min + System.Math.Abs(CH5_live_y_min * 0.005)
+                        CH5_live_y_min = CH5_live_y_min - System.Math.Abs(CH5_live_y_min * 0.005)
                     End If
                 End If
             End If
-            If Not TextBox_Ymax.Text = "" Then
+            If IsNumeric(TextBox_Ymax.Text) Then
                 CH5_live_y_max = TextBox_Ymax.Text
             Else
                 If dt.Rows(dt.Rows.Count - 1)(5) > CH5_live_y_max_abs Then
@@ -364,14 +364,14 @@ Partial Public Class GARVEVEL_APP
                     If CH5_live_y_max > 0 Then
                         CH5_live_y_max = CH5_live_y_max + System.Math.Abs(CH5_live_y_max * 0.005)
                     Else
-                        CH5_live_y_max = CH5_live_y_max - System.Math.Abs(CH5_live_y_max * 0.005)
+                        CH5_live_y_max = CH5_live_y_max + System.Math.Abs(CH5_live_y_max * 0.005)
                     End If
                 Else
                     CH5_live_y_max = CH5_live_y_max_abs
                     If CH5_live_y_max > 0 Then
                         CH5_live_y_max = CH5_live_y_max + System.Math.Abs(CH5_live_y_max * 0.005)
                     Else
-                        CH5_live_y_max = CH5_live_y_max - System.Math.Abs(CH5_live_y_max * 0.005)
+                        CH5_live_y_max = CH5_live_y_max + System.Math.Abs(CH5_live_y_max * 0.005)
                     End If
                 End If
             End If

@@ -359,6 +359,8 @@ Partial Public Class GARVEVEL_APP
                 favg += Double.Parse(dt.Rows(i).Item(2)) - f_start_value
             Next
             ' Because of the check above, end is greater than start, so the divisor is at least 1.
+            ' It counts the time steps, not the readings, so Favg is the thrust summed over the
+            ' steps divided by the burn time: the impulse over Tburn, as the ENG code takes it.
             favg /= (f_end_position - f_start_position)
 
             '****************************************
@@ -1386,8 +1388,8 @@ Partial Public Class GARVEVEL_APP
             For i As Integer = f_start_position To f_end_position
                 favg += Double.Parse(dt.Rows(i).Item(4))
             Next
-            ' The divisor is at least 1 because of the check above.
-            favg /= (f_end_position - f_start_position)
+            ' A plain mean: the divisor counts the readings summed, end - start + 1.
+            favg /= (f_end_position - f_start_position + 1)
 
             ' Only R1, R5 and R9 are refilled for CHC, so the other result labels keep whatever
             ' HideLabels leaves them as.
@@ -1599,8 +1601,8 @@ Partial Public Class GARVEVEL_APP
             For i As Integer = f_start_position To f_end_position
                 favg += Double.Parse(dt.Rows(i).Item(5))
             Next
-            ' The divisor is at least 1 because of the check above.
-            favg /= (f_end_position - f_start_position)
+            ' A plain mean: the divisor counts the readings summed, end - start + 1.
+            favg /= (f_end_position - f_start_position + 1)
 
             HideLabels()
 

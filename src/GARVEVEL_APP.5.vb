@@ -163,9 +163,9 @@ Partial Public Class GARVEVEL_APP
                  "'*********************************** INPUT DATA ******************************" & vbCrLf
 
         temp_string_array = TextBox_Notes.Lines
-        ' UBound - 1 stops one short, so the last line of the notes box is not written. The same
-        ' bound applies to the input lines below.
-        For i = 0 To UBound(temp_string_array) - 1
+        ' Every line of the notes box is written. The input lines below stop at UBound - 1,
+        ' because the input box always ends with a line break.
+        For i = 0 To UBound(temp_string_array)
             SaveString = SaveString & "'" & temp_string_array(i) & vbCrLf                 'adding notes
         Next
 
@@ -262,16 +262,15 @@ Partial Public Class GARVEVEL_APP
             If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
                 RadioButton_Real_Time.Checked = False
                 RadioButton_Off_Line.Checked = True
-                Dim file = New System.IO.StreamReader(OpenFileDialog1.FileName)         'open file
+                Using file = New System.IO.StreamReader(OpenFileDialog1.FileName)       'open file, closed at End Using even when a line fails
                 ' The seed is non-empty so the loop is entered, and it starts with an apostrophe
                 ' so the first pass only reads the first real line.
                 line = "''''"                                                  'not zero variable line
-                ' ReadLine returns Nothing at end of file, and Visual Basic compares Nothing equal
-                ' to "", so the loop stops there. It also stops at the first blank line, and any
-                ' rows after a blank line are never read.
-                While line <> ""                                               'reading lines
+                ' ReadLine returns Nothing at end of file, and the loop stops there. Blank lines
+                ' are skipped like comments.
+                While line IsNot Nothing                                       'reading lines
                     Application.DoEvents()
-                    If Strings.Left(line, 1) <> "'" Then
+                    If Strings.Left(line, 1) <> "'" And line <> "" Then
                         ' Each row goes through TempBuffer and PortDataReceived, so the parsing
                         ' rules live in that routine, not here. Encoding.ASCII turns any non-ASCII
                         ' character into "?".
@@ -282,7 +281,7 @@ Partial Public Class GARVEVEL_APP
                         line = file.ReadLine()                                 'read next line
                     End If
                 End While
-                file.Close()                                                   'close file
+                End Using                                                      'close file
             End If
 
         Catch ex As Exception
@@ -302,6 +301,8 @@ Partial Public Class GARVEVEL_APP
         ' libgdiplus writes the file under Mono, so the folder is joined with the platform's separator.
         pngFileName = Directory.GetCurrentDirectory & Path.DirectorySeparatorChar & "GLCD_THRUST_STAND_" & Date.Now.Year & "_" & Date.Now.Month & "_" & Date.Now.Day & "_" & Date.Now.Hour & "_" & Date.Now.Minute & "_" & Date.Now.Second & ".png"
         _bmp.Save(pngFileName, Drawing.Imaging.ImageFormat.Png)
+        formImage.Dispose()
+        _bmp.Dispose()
         ' Opens Explorer on the working folder, where the image was saved.
         System.Diagnostics.Process.Start("explorer.exe", Directory.GetCurrentDirectory)
     End Sub
@@ -481,13 +482,17 @@ Partial Public Class GARVEVEL_APP
 
     Private Sub CheckBox_NET_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles CheckBox_NET.CheckedChanged
         If CheckBox_NET.Checked = True Then
+            ' The weight is read before the &H9 command goes out. Without a whole number nothing
+            ' is sent and NET is unticked, so it can be ticked again once the weight is typed.
+            If Not Integer.TryParse(TextBox_CAL_WEIGHT.Text, weight) Then
+                MsgBox("THE CALIBRATION WEIGHT MUST BE A WHOLE NUMBER", MsgBoxStyle.Exclamation, "ERROR")
+                CheckBox_NET.Checked = False
+                Exit Sub
+            End If
             BufferOut(0) = &H0
             BufferOut(1) = &H9
             hidWriteEx(VendorID1, ProductID1, BufferOut(0))
             Threading.Thread.Sleep(500)
-            ' Integer.Parse throws on empty or non-numeric text. The &H9 command has already been
-            ' sent by then.
-            weight = Integer.Parse(TextBox_CAL_WEIGHT.Text)
             BufferOut(0) = &H0
             ' Only the low 8 bits of the weight are sent. 100 goes out as &H64, and 300 would
             ' arrive as 300 And 255 = 44.

@@ -204,6 +204,8 @@ Partial Public Class GARVEVEL_APP
         ' The date and time parts are not zero-padded, so names do not sort in time order. Two
         ' captures within one second share a name.
         bmp.Save(Directory.GetCurrentDirectory & Path.DirectorySeparatorChar & "GLCD_THRUST_STAND_T1_" & DateTime.Now.Year & "_" & DateTime.Now.Month & "_" & DateTime.Now.Day & "_" & DateTime.Now.Hour & "_" & DateTime.Now.Minute & "_" & DateTime.Now.Second & ".png", System.Drawing.Imaging.ImageFormat.Png)
+        gfx.Dispose()
+        bmp.Dispose()
         Process.Start("explorer.exe", Directory.GetCurrentDirectory)
 
     End Sub
@@ -231,17 +233,18 @@ Partial Public Class GARVEVEL_APP
         Try
 
             If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-                Dim thefile As StreamReader = New StreamReader(OpenFileDialog1.FileName)
+                Using thefile As StreamReader = New StreamReader(OpenFileDialog1.FileName)
                 ' The seed starts with an apostrophe, so the loop is entered and the first pass
-                ' only reads a line. Reading stops at the first blank line or at end of file,
-                ' because ReadLine returns Nothing and Nothing = "" is True.
+                ' only reads a line. Reading stops at end of file, where ReadLine returns Nothing;
+                ' blank lines are skipped like comments. End Using closes the file even when a
+                ' line fails.
                 line = "''''"
-                Do Until line = ""
+                Do Until line Is Nothing
 
                     ' Keeps the window responsive during long files.
                     Application.DoEvents()
 
-                    If Strings.Left(line, 1) <> "'" Then
+                    If Strings.Left(line, 1) <> "'" And line <> "" Then
                         ' The ASCII round trip turns any non-ASCII character into '?' before the
                         ' line is split.
                         TempBuffer = System.Text.Encoding.ASCII.GetBytes(line)
@@ -252,7 +255,7 @@ Partial Public Class GARVEVEL_APP
                     End If
 
                 Loop
-                thefile.Close()
+                End Using
             End If
         Catch ex As Exception
             ' Any failure in a line, such as a short line, a non-numeric field or a non-numeric

@@ -252,6 +252,8 @@ Partial Public Class GARVEVEL_APP
         ' Date parts are not zero-padded, so the names do not sort by time as text. Two captures
         ' in the same second get the same name.
         bmp.Save(Directory.GetCurrentDirectory() & Path.DirectorySeparatorChar & "GLCD_THRUST_STAND_SUMMARY_" & Date.Now.Year & "_" & Date.Now.Month & "_" & Date.Now.Day & "_" & Date.Now.Hour & "_" & Date.Now.Minute & "_" & Date.Now.Second & ".png", System.Drawing.Imaging.ImageFormat.Png)
+        g.Dispose()
+        bmp.Dispose()
         System.Diagnostics.Process.Start("explorer.exe", Directory.GetCurrentDirectory())
     End Sub
 #End Region
@@ -288,6 +290,13 @@ Partial Public Class GARVEVEL_APP
 
         saveFileDialog1.Filter = "ENG Files (*.eng*)|*.eng"
 
+        ' Both masses are divided by 1000 in the engine line, so a box without a number stops here,
+        ' before a file is chosen and opened.
+        If Not IsNumeric(TextBox_ENG_MGR.Text) Or Not IsNumeric(TextBox_ENG_MMO.Text) Then
+            MsgBox("MGR AND MOTOR MASS MUST BE NUMBERS", MsgBoxStyle.Exclamation, "ERROR")
+            Exit Sub
+        End If
+
         If saveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
             ' Append is True, so choosing an existing file adds another engine block after its
@@ -318,8 +327,7 @@ Partial Public Class GARVEVEL_APP
             '####SAVE THE ENGINE'S CORE DATA 
             SaveString = TextBox_ENG_CODE.Text & " " & TextBox_ENG_DIAMETER.Text & " " & TextBox_ENG_LENGTH.Text & " " & TextBox_ENG_DELAYS.Text & " " & (CDbl(TextBox_ENG_MGR.Text) / 1000).ToString & " " & (CDbl(TextBox_ENG_MMO.Text) / 1000).ToString & " " & TextBox_ENG_MAN.Text
             ' Fields are joined by single spaces, so a value containing a space adds a field. Both
-            ' masses are divided by 1000, e.g. 120 becomes 0.12. CDbl throws on an empty or
-            ' non-numeric mass, after the notes are already written.
+            ' masses are divided by 1000, e.g. 120 becomes 0.12.
             sw.WriteLine(SaveString)
             '#SAVE THE ENGINE's Thrust vs Time data
             temp_string_array = New String() {} 'resets the array

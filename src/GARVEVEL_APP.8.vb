@@ -275,6 +275,8 @@ Partial Public Class GARVEVEL_APP
         Dim gfx As Graphics = Graphics.FromImage(bmp)
         gfx.CopyFromScreen(Location.X, Location.Y, 0, 0, Size, CopyPixelOperation.SourceCopy)
         bmp.Save(Directory.GetCurrentDirectory & Path.DirectorySeparatorChar & "GLCD_THRUST_STAND_T" & PageOf(sender) & "_" & DateTime.Now.Year & "_" & DateTime.Now.Month & "_" & DateTime.Now.Day & "_" & DateTime.Now.Hour & "_" & DateTime.Now.Minute & "_" & DateTime.Now.Second & ".png", System.Drawing.Imaging.ImageFormat.Png)
+        gfx.Dispose()
+        bmp.Dispose()
         Process.Start("explorer.exe", Directory.GetCurrentDirectory)
     End Sub
 
@@ -293,17 +295,17 @@ Partial Public Class GARVEVEL_APP
         Me.Cursor = Cursors.WaitCursor
         Try
             If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-                Dim thefile As StreamReader = New StreamReader(OpenFileDialog1.FileName)
+                Using thefile As StreamReader = New StreamReader(OpenFileDialog1.FileName)
                 line = "''''"
-                Do Until line = ""
+                Do Until line Is Nothing
                     Application.DoEvents()
-                    If Strings.Left(line, 1) <> "'" Then
+                    If Strings.Left(line, 1) <> "'" And line <> "" Then
                         TempBuffer = System.Text.Encoding.ASCII.GetBytes(line)
                         PortDataReceived_Tn(n)
                     End If
                     line = thefile.ReadLine
                 Loop
-                thefile.Close()
+                End Using
             End If
         Catch ex As Exception
             MsgBox("THE FILE COULD NOT BE OPENED" & vbCrLf & "Error message:" & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.OkOnly, "ERROR")

@@ -59,7 +59,7 @@ Public Class LiveFileTests
             Open(form, BurnTest())
             Dim output As String = Nothing
             Run(Sub()
-                    form.TextBox_Notes.Text = "first note" & vbCrLf & "second note" & vbCrLf
+                    form.TextBox_Notes.Text = "first note" & vbCrLf & "second note"
                     form.TextBox_Mgr.Text = "20"
                     output = form.TextBox_Output.Text
                 End Sub)
@@ -152,6 +152,23 @@ Public Class LiveFileTests
                                        End Sub)
         Try
             Assert.Equal("Fmax=24.32 N|Tfmax=0.3 sec|Favg=21.14 N|Tburn=0.5 sec|Isp=47.5 sec|Ito=9.32 N/sec|Mgr=20 gr|CLASS C|Low Power|5-10", Results(form))
+        Finally
+            Close(form)
+        End Try
+    End Sub
+
+    ' C and T are plain readings, so their average is the mean of the rows from Xmin to Xmax.
+    <Theory>
+    <InlineData("CHC", "CHCavg=25")>
+    <InlineData("CHT", "Tavg=1.1 C")>
+    Public Sub PlotOfCOrTShowsTheMeanOfTheTypedRows(channel As String, average As String)
+        Dim form = Plotted(BurnTest(), Sub(f)
+                                           DirectCast(f.Controls.Find("CheckBox_" & channel, True)(0), CheckBox).Checked = True
+                                           f.TextBox_Xmin.Text = "3"
+                                           f.TextBox_Xmax.Text = "16"
+                                       End Sub)
+        Try
+            Run(Sub() Assert.Equal(average, form.Label_R9.Text))
         Finally
             Close(form)
         End Try

@@ -124,9 +124,71 @@ Public Class StandTests
                     form.CheckBox_GROSS.Checked = True
                     Assert.Equal("100", form.TextBox_CAL_WEIGHT.Text)
                     Assert.Equal(Color.Red, form.OvalShape4.BackColor)
+                    form.TextBox_CAL_WEIGHT.Text = ""
+                End Sub)
+            Answering(DialogResult.OK, Sub() form.CheckBox_NET.Checked = True)
+            Assert.Equal("ERROR", LastAnswered)
+            Run(Sub()
+                    Assert.False(form.CheckBox_NET.Checked)
+                    Assert.Equal(Color.Red, form.OvalShape4.BackColor)
+                    form.TextBox_CAL_WEIGHT.Text = "100"
                     form.CheckBox_NET.Checked = True
                     Assert.Equal(Color.Green, form.OvalShape4.BackColor)
                     Assert.Equal("APPLY", form.Button_Apply.Text)
+                End Sub)
+        Finally
+            Close(form)
+        End Try
+    End Sub
+
+    ' A box that holds no number while the readings arrive, such as a half-typed "-": the
+    ' coefficient box keeps the stand's coefficient and the limit box counts as empty.
+    <Fact>
+    Public Sub RealTimeGoesOnWhileBoxesAreHalfTyped()
+        Dim form = StartForm(BurnTest())
+        Try
+            Run(Sub()
+                    form.TextBox_CoefA.Text = "-"
+                    form.TextBox_Ymin.Text = "-"
+                    form.RadioButton_Real_Time.Checked = True
+                    form.CheckBox_CHA.Checked = True
+                    form.Button_Plot.PerformClick()
+                    form.Button_Apply.PerformClick()
+                End Sub)
+            WaitFor(Function() form.TextBox_Output.Text.Contains("22;2.10;"))
+            Run(Sub()
+                    Assert.Contains("9;0.80;29.42;2.04;25;1.08", form.TextBox_Output.Lines)
+                    Assert.Equal(2.69, form.Chart1.ChartAreas("CHA").AxisY.Minimum)
+                    form.Button_Apply.PerformClick()
+                End Sub)
+        Finally
+            Close(form)
+        End Try
+    End Sub
+
+    ' Readings below zero on every channel, with no limits typed: each axis still spans them all.
+    <Fact>
+    Public Sub RealTimeAxesSpanNegativeReadings()
+        Dim rows = String.Concat(Enumerable.Range(0, 20).Select(Function(i) String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.00};{1};{2};{3};{4};", i * 0.1, -100000 - 1000 * i, -100000 + 1000 * i, -20000 - 1000 * i, -5000 - 100 * i) & vbCrLf))
+        Dim form = StartForm(TestFile("CH_Coef;1;1;0.001;1000;" & vbCrLf & "Info;COLD;3;;1;" & vbCrLf & rows))
+        Try
+            Run(Sub()
+                    form.RadioButton_Real_Time.Checked = True
+                    form.CheckBox_CHC.Checked = True
+                    form.Button_Plot.PerformClick()
+                    form.Button_Apply.PerformClick()
+                End Sub)
+            WaitFor(Function() form.TextBox_Output.Text.Contains("20;1.90;"))
+            Run(Sub()
+                    form.Button_Apply.PerformClick()
+                    Dim readings = form.TextBox_Output.Lines.Where(Function(row) row <> "").Select(Function(row) row.Split(";"c)).ToList()
+                    For Each area In {"CHA", "CHB", "CHC", "CHT"}
+                        Dim column = Array.IndexOf({"CHA", "CHB", "CHC", "CHT"}, area) + 2
+                        Dim axis = form.Chart1.ChartAreas(area).AxisY
+                        For Each reading In readings
+                            Assert.InRange(Double.Parse(reading(column)), axis.Minimum, axis.Maximum)
+                        Next
+                    Next
                 End Sub)
         Finally
             Close(form)

@@ -130,9 +130,14 @@ Public Class TestPageTests
                     Assert.Equal(13, form.Chart_ENG.Series("ENG").Points.Count)
                     form.TextBox_ENG_DIAMETER.Text = "29"
                     form.TextBox_ENG_LENGTH.Text = "124"
+                    form.TextBox_ENG_NOTES.Text = "test note"
+                End Sub)
+            Answering(DialogResult.OK, Sub() form.Button_Create_ENG.PerformClick())
+            Assert.Equal("ERROR", LastAnswered)
+            Assert.False(File.Exists(engine))
+            Run(Sub()
                     form.TextBox_ENG_MGR.Text = "120"
                     form.TextBox_ENG_MMO.Text = "40"
-                    form.TextBox_ENG_NOTES.Text = "test note"
                 End Sub)
             Answering(DialogResult.OK, Sub() form.Button_Create_ENG.PerformClick(), engine)
             Dim lines = File.ReadAllLines(engine)
