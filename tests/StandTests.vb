@@ -3,6 +3,16 @@
 ''' </summary>
 Public Class StandTests
 
+    ''' <summary>Starts a live run as a user does: Real Time, the channel ticked, PLOT, APPLY.</summary>
+    Private Shared Sub StartRealTime(form As GARVEVEL_APP, channel As CheckBox)
+        Run(Sub()
+                form.RadioButton_Real_Time.Checked = True
+                channel.Checked = True
+                form.Button_Plot.PerformClick()
+                form.Button_Apply.PerformClick()
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub StandPluggedInTurnsTheButtonGreenAndItsClickShowsConnected()
         Dim form = StartForm(BurnTest())
@@ -21,13 +31,8 @@ Public Class StandTests
     Public Sub RealTimePlotsAndLogsTheReadingsUntilStop()
         Dim form = StartForm(BurnTest())
         Try
-            Run(Sub()
-                    form.RadioButton_Real_Time.Checked = True
-                    form.CheckBox_CHA.Checked = True
-                    form.Button_Plot.PerformClick()
-                    form.Button_Apply.PerformClick()
-                    Assert.Equal("STOP", form.Button_Apply.Text)
-                End Sub)
+            StartRealTime(form, form.CheckBox_CHA)
+            Run(Sub() Assert.Equal("STOP", form.Button_Apply.Text))
             WaitFor(Function() form.TextBox_Output.Text.Contains("22;2.10;"))
             Run(Sub()
                     Assert.Contains("0.80;3000;208;25000;1080;", form.TextBox_Input.Text)
@@ -150,11 +155,8 @@ Public Class StandTests
             Run(Sub()
                     form.TextBox_CoefA.Text = "-"
                     form.TextBox_Ymin.Text = "-"
-                    form.RadioButton_Real_Time.Checked = True
-                    form.CheckBox_CHA.Checked = True
-                    form.Button_Plot.PerformClick()
-                    form.Button_Apply.PerformClick()
                 End Sub)
+            StartRealTime(form, form.CheckBox_CHA)
             WaitFor(Function() form.TextBox_Output.Text.Contains("22;2.10;"))
             Run(Sub()
                     Assert.Contains("9;0.80;29.42;2.04;25;1.08", form.TextBox_Output.Lines)
@@ -172,19 +174,13 @@ Public Class StandTests
         Dim rows = String.Concat(Enumerable.Range(0, 20).Select(Function(i) String.Format(Globalization.CultureInfo.InvariantCulture, "{0:0.00};{1};{2};{3};{4};", i * 0.1, -100000 - 1000 * i, -100000 + 1000 * i, -20000 - 1000 * i, -5000 - 100 * i) & vbCrLf))
         Dim form = StartForm(TestFile("CH_Coef;1;1;0.001;1000;" & vbCrLf & "Info;COLD;3;;1;" & vbCrLf & rows))
         Try
-            Run(Sub()
-                    form.RadioButton_Real_Time.Checked = True
-                    form.CheckBox_CHC.Checked = True
-                    form.Button_Plot.PerformClick()
-                    form.Button_Apply.PerformClick()
-                End Sub)
+            StartRealTime(form, form.CheckBox_CHC)
             WaitFor(Function() form.TextBox_Output.Text.Contains("20;1.90;"))
             Run(Sub()
                     form.Button_Apply.PerformClick()
                     Dim readings = form.TextBox_Output.Lines.Where(Function(row) row <> "").Select(Function(row) row.Split(";"c)).ToList()
-                    For Each area In {"CHA", "CHB", "CHC", "CHT"}
-                        Dim column = Array.IndexOf({"CHA", "CHB", "CHC", "CHT"}, area) + 2
-                        Dim axis = form.Chart1.ChartAreas(area).AxisY
+                    For column = 2 To 5
+                        Dim axis = form.Chart1.ChartAreas({"CHA", "CHB", "CHC", "CHT"}(column - 2)).AxisY
                         For Each reading In readings
                             Assert.InRange(Double.Parse(reading(column)), axis.Minimum, axis.Maximum)
                         Next
