@@ -9,7 +9,7 @@ Partial Public Class GARVEVEL_APP
         InitializeComponent()
     End Sub
 
-    Friend WithEvents Button_Apply, Button_GLCD_THRUST_STAND, Button1, Button_Open, Button_Clear_Input_output As System.Windows.Forms.Button
+    Friend WithEvents Button_Apply, Button_GLCD_THRUST_STAND, Button_Save, Button_Open, Button_Clear_Input_output As System.Windows.Forms.Button
     Friend WithEvents Button_Image, Button_Reset, Button_Plot, Button_IMG_SUMMARY, Button_Reset_ENG, Button_Create_ENG As System.Windows.Forms.Button
     Friend WithEvents Button_OPEN_T1, Button_PLOT_T1, Button_IMG_T1, Button_RESET_T1 As System.Windows.Forms.Button
     Friend WithEvents RadioButton_Off_Line As System.Windows.Forms.RadioButton
@@ -85,7 +85,7 @@ Partial Public Class GARVEVEL_APP
         For k = 0 To 3
             Add(Of CheckBox)(live, "CheckBox_" & grids(k), grids(k).Replace("_", " "), 240 + k * 105, 146, 100, 23)
         Next
-        Dim buttons = {"Button_Open", "Button1", "Button_Clear_Input_output", "Button_Reset", "Button_Plot", "Button_Image"}
+        Dim buttons = {"Button_Open", "Button_Save", "Button_Clear_Input_output", "Button_Reset", "Button_Plot", "Button_Image"}
         Dim captions = {"OPEN", "SAVE", "CLEAR", "RESET", "PLOT", "IMAGE"}
         For k = 0 To 5
             Add(Of Button)(live, buttons(k), captions(k), 8 + k * 82, 174, 76, 23)

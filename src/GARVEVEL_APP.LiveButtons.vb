@@ -126,7 +126,7 @@ Partial Public Class GARVEVEL_APP
     End Sub
 
 
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
+    Private Sub Button_Save_Click(sender As System.Object, e As System.EventArgs) Handles Button_Save.Click
         ' Every header line starts with an apostrophe, so Button_Open_Click skips it when the file
         ' is read back.
         SaveString = "'*****************************************************************************" & vbCrLf &

@@ -63,7 +63,7 @@ Public Class LiveFileTests
                     form.TextBox_Mgr.Text = "20"
                     output = form.TextBox_Output.Text
                 End Sub)
-            Answering(DialogResult.OK, Sub() form.Button1.PerformClick(), saved)
+            Answering(DialogResult.OK, Sub() form.Button_Save.PerformClick(), saved)
             Dim text = File.ReadAllText(saved)
             Assert.Contains("'first note" & vbCrLf & "'second note" & vbCrLf & "CH_Coef;1;1;0.001;1000;" & vbCrLf & "Info;MOTOR1;7;20;1;" & vbCrLf & "0.00;500;200;25000;1000;", text)
             Assert.Contains("2.10;480;221;25000;1210;" & vbCrLf & "'*********************************** END OF DATA", text)
