@@ -38,7 +38,7 @@ Partial Public Class GARVEVEL_APP
     Private objMutex As Mutex
     Private help_txt As String
 
-    Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub GARVEVEL_APP_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
         ' A named mutex allows one running copy. WaitOne(0) returns at once, and False means
         ' another process holds the mutex, so this copy releases its handle and ends.
@@ -323,7 +323,7 @@ Partial Public Class GARVEVEL_APP
 
     End Sub
 
-    Private Sub Form1_FormClosed(sender As System.Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub GARVEVEL_APP_FormClosed(sender As System.Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
 
 
 #Region "HID DEACTIVATION"
