@@ -30,16 +30,16 @@ Partial Public Class GARVEVEL_APP
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim tabs As New TabControl With {.Name = "TabControl1", .Dock = DockStyle.Fill}
-        Dim live As New TabPage("LIVE") With {.Name = "TabPage1"}
+        Dim live As New TabPage("LIVE") With {.Name = "TabPage_LIVE"}
         tabs.TabPages.Add(live)
         For n = 1 To 8
-            Dim page As New TabPage("T" & n) With {.Name = "TabPage" & (n + 1)}
+            Dim page As New TabPage("T" & n) With {.Name = "TabPage_T" & n}
             tabs.TabPages.Add(page)
             AddTestPage(page, n)
         Next
-        Dim summary As New TabPage("SUMMARY") With {.Name = "TabPage10"}
-        Dim help As New TabPage("HELP") With {.Name = "TabPage11"}
-        Dim eng As New TabPage("ENG") With {.Name = "TabPage12"}
+        Dim summary As New TabPage("SUMMARY") With {.Name = "TabPage_SUMMARY"}
+        Dim help As New TabPage("HELP") With {.Name = "TabPage_HELP"}
+        Dim eng As New TabPage("ENG") With {.Name = "TabPage_ENG"}
         tabs.TabPages.AddRange({summary, help, eng})
 
         ' LIVE: the stand, its modes, the test's boxes and the live or off line plot.

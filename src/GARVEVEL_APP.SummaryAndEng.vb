@@ -26,7 +26,7 @@ Partial Public Class GARVEVEL_APP
     Private dt_T1_SUMMARY, dt_T2_SUMMARY, dt_T3_SUMMARY, dt_T4_SUMMARY, dt_T5_SUMMARY As New DataTable
     Private dt_T6_SUMMARY, dt_T7_SUMMARY, dt_T8_SUMMARY As New DataTable
 
-    Friend WithEvents TabPage12 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage_ENG As System.Windows.Forms.TabPage
     Friend WithEvents CheckBox_INCREMENTAL_T8 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox_WAIVER_T8 As System.Windows.Forms.CheckBox
     Friend WithEvents TextBox_MGR_T8 As System.Windows.Forms.TextBox
@@ -119,7 +119,7 @@ Partial Public Class GARVEVEL_APP
 
             TextBox_ENG_DATA.Text = temp_string
 
-            TabControl1.SelectedTab = TabPage12
+            TabControl1.SelectedTab = TabPage_ENG
 
         End If
 
@@ -144,7 +144,7 @@ Partial Public Class GARVEVEL_APP
 
             TextBox_ENG_DATA.Text = temp_string
 
-            TabControl1.SelectedTab = TabPage12
+            TabControl1.SelectedTab = TabPage_ENG
 
         End If
 

@@ -428,7 +428,7 @@ Partial Public Class GARVEVEL_APP
                     temp_string = temp_string & x.ToString & " 0" & vbCrLf
                 End If
                 TextBox_ENG_DATA.Text = temp_string
-                TabControl1.SelectedTab = TabPage12
+                TabControl1.SelectedTab = TabPage_ENG
             End If
         Next
     End Sub

@@ -14,7 +14,7 @@ Partial Public Class GARVEVEL_APP
     Friend WithEvents Button_ENG_T3 As System.Windows.Forms.Button
     Friend WithEvents Button_ENG_T2 As System.Windows.Forms.Button
     Friend WithEvents Button_ENG_T1 As System.Windows.Forms.Button
-    Friend WithEvents TabPage11 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage_HELP As System.Windows.Forms.TabPage
     Friend WithEvents RadioButton_CALIBRATION As System.Windows.Forms.RadioButton
     Friend WithEvents CheckBox_DL_MEM3 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox_DL_MEM2 As System.Windows.Forms.CheckBox

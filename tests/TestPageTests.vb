@@ -125,7 +125,7 @@ Public Class TestPageTests
         Try
             Run(Sub()
                     form.Button_ENG_T5.PerformClick()
-                    Assert.Same(form.TabPage12, form.TabControl1.SelectedTab)
+                    Assert.Same(form.TabPage_ENG, form.TabControl1.SelectedTab)
                     Assert.Equal("D12", form.TextBox_ENG_CODE.Text)
                     Assert.Equal(13, form.Chart_ENG.Series("ENG").Points.Count)
                     form.TextBox_ENG_DIAMETER.Text = "29"
