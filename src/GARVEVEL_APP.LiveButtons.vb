@@ -200,9 +200,7 @@ Partial Public Class GARVEVEL_APP
     End Sub
 
     Private Sub Button_Clear_Input_output_Click(sender As System.Object, e As System.EventArgs) Handles Button_Clear_Input_output.Click
-        Dim msh As MsgBoxResult
-        msh = MsgBox("ATTENTION INPUT/OUTPUT DATA WILL BE LOST", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "RESET")
-        If msh = MsgBoxResult.Yes Then
+        If MsgBox("ATTENTION INPUT/OUTPUT DATA WILL BE LOST", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "RESET") = MsgBoxResult.Yes Then
             ' Unlike Button_Reset_Click, this keeps series points, test info, coefficients and
             ' checkbox states. Only data, text and area visibility are reset.
             dt.Clear()
@@ -325,9 +323,7 @@ Partial Public Class GARVEVEL_APP
     End Sub
 
     Private Sub Button_Reset_Click(sender As System.Object, e As System.EventArgs) Handles Button_Reset.Click
-        Dim msh As MsgBoxResult
-        msh = MsgBox("ATTENTION ALL DATA WILL BE LOST", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "RESET")
-        If msh = MsgBoxResult.Yes Then
+        If MsgBox("ATTENTION ALL DATA WILL BE LOST", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "RESET") = MsgBoxResult.Yes Then
             Button_Apply.Text = "APPLY"
             Chart1.ChartAreas("CHA").Visible = False
             Chart1.ChartAreas("CHB").Visible = False
